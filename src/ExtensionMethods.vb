@@ -34,7 +34,8 @@ Public Module ExtensionMethods
         For Each element In KoordinatListe
             pktLst.Add(element)
         Next
-        For Each element In pktLst
+        For i = 0 To pktLst.Count - 1
+            Dim element As Punkt = pktLst(i)
             element.R = Math.Sqrt((element.X - XMid) ^ 2 + (element.Y - YMid) ^ 2)
             Dim Height As Double = element.X - XMid
             Dim Bredde As Double = element.Y - YMid
@@ -54,6 +55,7 @@ Public Module ExtensionMethods
             If element.Y - YMid < 0 Then 'I 3. eller 4. kvadrant
                 element.V += Math.PI
             End If
+            pktLst(i) = element
         Next
         Dim ordnetListe As List(Of Punkt) = pktLst.OrderBy(Function(x) x.V).ToList
         Return ordnetListe

@@ -1,6 +1,23 @@
 Public Structure Punkt
     Public N, E As Double
     ''' <summary>
+    ''' Distance and direction from the centre of a point list, as ExtensionMethods.Ordnet sets them.
+    ''' </summary>
+    Public R, V As Double
+    ''' <summary>
+    ''' X is the easting and Y the northing, the order DALDOL.Beregn gets them in.
+    ''' </summary>
+    Public ReadOnly Property X As Double
+        Get
+            Return E
+        End Get
+    End Property
+    Public ReadOnly Property Y As Double
+        Get
+            Return N
+        End Get
+    End Property
+    ''' <summary>
     ''' Takes easting first, although N is declared before E.
     ''' </summary>
     Public Sub New(Easting As Double, Northing As Double)

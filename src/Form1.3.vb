@@ -289,7 +289,7 @@ Partial Public Class Form1
                     ' clockwise in degrees, hence 360 minus. Example: π / 2 gives 270, so the name
                     ' reads upward.
                     gEjer.RotateTransform(360 - (180 * vejnavn(v).Retning / Math.PI))
-                    gEjer.DrawString(vejnavn(v).c, vejnavnfont, Brushes.Black, 0, 0, vejStro)
+                    gEjer.DrawString(vejnavn(v).Navn, vejnavnfont, Brushes.Black, 0, 0, vejStro)
                     ' The transform is reset after each label so the next translate and rotate do
                     ' not add to this one.
                     gEjer.ResetTransform()
@@ -304,14 +304,14 @@ Partial Public Class Form1
                         .Y = (Kvalitetsfaktor * FormPrint.papirHoejde / 2) - (fritekst(v).Punkt.N - papircenterNE.N) * ((Kvalitetsfaktor * 1000) / scalePrint)}
                     ' FontStr is relative to 8: FontStr 8 at 100 % gives 20 points, the same size
                     ' as road names.
-                    Dim fritekstfont As New Font("Arial", fritekst(v).FontStr / 8 * Convert.ToDouble(FormPrint.nupUdskriftskvalitet.Value) * 20 / 100, FontStyle.Regular)
+                    Dim fritekstfont As New Font("Arial", Convert.ToSingle(fritekst(v).FontStr / 8 * Convert.ToDouble(FormPrint.nupUdskriftskvalitet.Value) * 20 / 100), FontStyle.Regular)
                     Dim vejStro As New StringFormat
                     vejStro.Alignment = StringAlignment.Near
                     ' The text's bottom left corner is anchored on the point, so the text sits
                     ' above and to the right of it.
                     vejStro.LineAlignment = StringAlignment.Far
                     gEjer.TranslateTransform(cp.X, cp.Y)
-                    gEjer.DrawString(fritekst(v).d, fritekstfont, Brushes.Black, 0, 0, vejStro)
+                    gEjer.DrawString(fritekst(v).Tekst, fritekstfont, Brushes.Black, 0, 0, vejStro)
                     gEjer.ResetTransform()
                     vejStro.Dispose()
                 Next

@@ -443,7 +443,7 @@ Partial Public Class Form1
                             ' Appending keeps the new name last, which vejnavn2 relies on.
                             ReDim Preserve vejnavn(vejnavn.Length)
                         End If
-                        vejnavn(vejnavn.Length - 1).Vejnavn = vejnavnVej
+                        vejnavn(vejnavn.Length - 1).Navn = vejnavnVej
                         vejnavn(vejnavn.Length - 1).Punkt = pktVejudpeg
                         vejnavn(vejnavn.Length - 1).Retning = vejnavnretning
                         danGrafik()
@@ -474,13 +474,13 @@ Partial Public Class Form1
                 End If
                 If fritekstNr > -1 Then
                     'fritekst fundet - rediger
-                    FormFritekst.tbFritekst.Text = fritekst(fritekstNr).Fritekst
+                    FormFritekst.tbFritekst.Text = fritekst(fritekstNr).Tekst
                     FormFritekst.cbFontStr.Text = fritekst(fritekstNr).FontStr.ToString
 
                     ' Any result other than OK deletes the existing text, so closing the dialog
                     ' without OK removes it.
                     If FormFritekst.ShowDialog = DialogResult.OK Then
-                        fritekst(fritekstNr).Fritekst = FormFritekst.tbFritekst.Text
+                        fritekst(fritekstNr).Tekst = FormFritekst.tbFritekst.Text
                         Try
                             ' The text is already updated when a font size fails to convert, and
                             ' the old size stays.
@@ -507,7 +507,7 @@ Partial Public Class Form1
                         Else
                             ReDim Preserve fritekst(fritekst.Length)
                         End If
-                        fritekst(fritekst.Length - 1).Fritekst = FormFritekst.tbFritekst.Text
+                        fritekst(fritekst.Length - 1).Tekst = FormFritekst.tbFritekst.Text
                         fritekst(fritekst.Length - 1).Punkt = fritekstPunkt
                         Try
                             ' The entry is already added here, so a font size that fails to

@@ -1,8 +1,6 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private imgWMS() As Image
-
     Public Sub danGrafik()
         'Tegner alt der vises i panelTegning
 
@@ -279,7 +277,7 @@ Partial Public Class Form1
                     ' screen coordinates, hence 360 minus the angle in degrees. Example: pi/2
                     ' gives 270.
                     jdksgraphics.RotateTransform(360 - 180 * vejnavn(i).Retning / Math.PI)
-                    jdksgraphics.DrawString(vejnavn(i).Vejnavn, vejnavnFont, Brushes.Black, 0, 0, vejnavnStringFormat)
+                    jdksgraphics.DrawString(vejnavn(i).Navn, vejnavnFont, Brushes.Black, 0, 0, vejnavnStringFormat)
                     ' The reset is needed so the next label's translate does not add to this one.
                     jdksgraphics.ResetTransform()
                     vejnavnStringFormat.Dispose()
