@@ -216,6 +216,9 @@ Partial Public Class Form1
   Private Sub btnFritekst_Click(sender As Object, e As EventArgs) Handles btnFritekst.Click
     SkiftOrdre("fritekst")
   End Sub
+  Private Sub btnVejnavn_Click(sender As Object, e As EventArgs) Handles btnVejnavn.Click
+    SkiftOrdre("vejnavn")
+  End Sub
 
 #Region "RBG"
 

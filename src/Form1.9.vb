@@ -449,9 +449,8 @@ Partial Public Class Form1
                 End If
             End If
 
-            ' The folder part of the path, up to the last backslash, becomes the start folder of
-            ' the next save dialog.
-            saveasDir = filnavn.Substring(0, filnavn.LastIndexOf("\"))
+            ' The folder part of the path becomes the start folder of the next save dialog.
+            saveasDir = Path.GetDirectoryName(filnavn)
 
             skrivMaalforholdIStatus()
             OpdaterKnapStatus()

@@ -308,7 +308,7 @@ Partial Public Class Form1
         Try
             ' The file association is written per user under HKCU, so no administrator rights are
             ' needed.
-            My.Computer.Registry.CurrentUser.CreateSubKey("Software\Classes\.pop").SetValue("", "NorvoTiafile", Microsoft.Win32.RegistryValueKind.String)
+            My.Computer.Registry.CurrentUser.CreateSubKey("Software\Classes\.pop").SetValue("", "JALLANIXOversigtskortfile", Microsoft.Win32.RegistryValueKind.String)
             My.Computer.Registry.CurrentUser.CreateSubKey("Software\Classes\JALLANIXOversigtskortfile\DefaultIcon").SetValue("", NorvoTiasti & "\norvotia.exe,0", Microsoft.Win32.RegistryValueKind.String)
             ' "%1" is quoted so that project paths containing spaces arrive as a single argument.
             My.Computer.Registry.CurrentUser.CreateSubKey("Software\Classes\JALLANIXOversigtskortfile\shell\open\command").SetValue("", NorvoTiasti & "\norvotia.cmd ""%1""", Microsoft.Win32.RegistryValueKind.String)
