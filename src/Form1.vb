@@ -27,6 +27,14 @@ Partial Public Class Form1
     Public Shared KMSKortforsyningPassword As String
     Public DatafordelerBrugernavn As String
     Public DatafordelerPassword As String
+    ''' <summary>
+    ''' Addresses of the outside services, each read from a key of its own in norvotia.ini.
+    ''' </summary>
+    Public DatafordelerAdresse As String = "https://services.datafordeler.dk"
+    Public DawaAdresse As String = "https://dawa.aws.dk"
+    Public DataforsyningenAdresse As String = "https://api.dataforsyningen.dk"
+    Public EjeroplysningerAdresse As String = "https://ejeroplysninger.example"
+    Public OpdateringAdresse As String = "http://www.opdatering.example"
     Public Shared NorvoTiasti As String
     Public DecimalSeparator As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
     Public Shared Logofil As String
@@ -97,39 +105,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        'Gennemtjek versionsnummer mod jallanix-server. Versionsnummeret er de sidste cifre i formens titel
-        Try
-            Dim myHttpWebRequest As HttpWebRequest = HttpWebRequest.Create("http://www.opdatering.example/norvotia/versionscheck.txt")
-            ' Setting Proxy to Nothing sends the request directly instead of through the system
-            ' proxy.
-            myHttpWebRequest.Proxy = Nothing
-            Dim myHttpWebResponse As HttpWebResponse = myHttpWebRequest.GetResponse()
-            Dim receiveStream As Stream = myHttpWebResponse.GetResponseStream()
-            Dim readStream As New StreamReader(receiveStream, System.Text.Encoding.UTF8)
-            Dim JALLANIXVersionsnr As String = readStream.ReadToEnd()
-
-            ' The version is the text after the last space in the form title, and the server file
-            ' must hold a bare integer. Title "NorvoTia 17" against server "18" triggers the
-            ' prompt. A non-numeric value or a network error lands in the Catch, and loading
-            ' continues.
-            If CInt(Me.Text.Substring(Me.Text.LastIndexOf(" ") + 1)) < CInt(JALLANIXVersionsnr) Then
-                If MsgBox("Der er ny version af NorvoTia tilgængelig på www.opdatering.example/norvotia." & vbNewLine & "Programpakken downloades og lægges på server som tidligere versioner." & vbNewLine & "Vil du læse nyheder.txt?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                    myHttpWebRequest = HttpWebRequest.Create("http://www.opdatering.example/norvotia/nyheder.txt")
-                    myHttpWebResponse = myHttpWebRequest.GetResponse()
-                    receiveStream = myHttpWebResponse.GetResponseStream()
-                    ' The news file is read with the system ANSI code page, whereas the version
-                    ' file is read as UTF-8.
-                    readStream = New StreamReader(receiveStream, System.Text.Encoding.Default)
-                    JALLANIXVersionsnr = readStream.ReadToEnd()
-
-                    FormVisNyheder.tbNyheder.Clear()
-                    FormVisNyheder.tbNyheder.AppendText(JALLANIXVersionsnr)
-                    FormVisNyheder.ShowDialog()
-                End If
-            End If
-        Catch ex As Exception
-            MsgBox("Versionscheck af NorvoTia lykkedes ikke. JALLANIX-server ikke tilgængelig!")
-        End Try
 
         'læs datagrundlag
         KMSKortforsyningBrugernavn = "" : KMSKortforsyningPassword = "" : DatafordelerBrugernavn = "" : DatafordelerPassword = "" : NorvoTiasti = "" : Logobredde = 40 : PrintBundMargin = 9
@@ -163,6 +138,11 @@ Partial Public Class Form1
                             ' a single separator. For example, "C:\NorvoTia\" becomes "C:\NorvoTia".
                             If CStr(NorvoTiasti.Chars(NorvoTiasti.Length - 1)) = "\" Then NorvoTiasti = NorvoTiasti.Remove(NorvoTiasti.Length - 1, 1)
                         End If
+                        If srParam(0).ToLower = "datafordeleradresse" Then DatafordelerAdresse = srParam(1)
+                        If srParam(0).ToLower = "dawaadresse" Then DawaAdresse = srParam(1)
+                        If srParam(0).ToLower = "dataforsyningenadresse" Then DataforsyningenAdresse = srParam(1)
+                        If srParam(0).ToLower = "ejeroplysningeradresse" Then EjeroplysningerAdresse = srParam(1)
+                        If srParam(0).ToLower = "opdateringadresse" Then OpdateringAdresse = srParam(1)
                         If srParam(0).ToLower = "logobredde" Then
                             Try
                                 ' A non-numeric width keeps the default of 40.
@@ -197,6 +177,40 @@ Partial Public Class Form1
             MsgBox("NorvoTiasti ikke angivet i NorvoTia.ini!", MsgBoxStyle.Critical)
             Me.Close()
         End If
+
+        'Gennemtjek versionsnummer mod jallanix-server. Versionsnummeret er de sidste cifre i formens titel
+        Try
+            Dim myHttpWebRequest As HttpWebRequest = HttpWebRequest.Create(OpdateringAdresse & "/norvotia/versionscheck.txt")
+            ' Setting Proxy to Nothing sends the request directly instead of through the system
+            ' proxy.
+            myHttpWebRequest.Proxy = Nothing
+            Dim myHttpWebResponse As HttpWebResponse = myHttpWebRequest.GetResponse()
+            Dim receiveStream As Stream = myHttpWebResponse.GetResponseStream()
+            Dim readStream As New StreamReader(receiveStream, System.Text.Encoding.UTF8)
+            Dim JALLANIXVersionsnr As String = readStream.ReadToEnd()
+
+            ' The version is the text after the last space in the form title, and the server file
+            ' must hold a bare integer. Title "NorvoTia 17" against server "18" triggers the
+            ' prompt. A non-numeric value or a network error lands in the Catch, and loading
+            ' continues.
+            If CInt(Me.Text.Substring(Me.Text.LastIndexOf(" ") + 1)) < CInt(JALLANIXVersionsnr) Then
+                If MsgBox("Der er ny version af NorvoTia tilgængelig på www.opdatering.example/norvotia." & vbNewLine & "Programpakken downloades og lægges på server som tidligere versioner." & vbNewLine & "Vil du læse nyheder.txt?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                    myHttpWebRequest = HttpWebRequest.Create(OpdateringAdresse & "/norvotia/nyheder.txt")
+                    myHttpWebResponse = myHttpWebRequest.GetResponse()
+                    receiveStream = myHttpWebResponse.GetResponseStream()
+                    ' The news file is read with the system ANSI code page, whereas the version
+                    ' file is read as UTF-8.
+                    readStream = New StreamReader(receiveStream, System.Text.Encoding.Default)
+                    JALLANIXVersionsnr = readStream.ReadToEnd()
+
+                    FormVisNyheder.tbNyheder.Clear()
+                    FormVisNyheder.tbNyheder.AppendText(JALLANIXVersionsnr)
+                    FormVisNyheder.ShowDialog()
+                End If
+            End If
+        Catch ex As Exception
+            MsgBox("Versionscheck af NorvoTia lykkedes ikke. JALLANIX-server ikke tilgængelig!")
+        End Try
 
         'Slet eventuel gammel registry oversigtskort2009
         If My.Computer.Registry.CurrentUser.OpenSubKey("software\JALLANIX\oversigtskort2009", True) IsNot Nothing Then

@@ -326,8 +326,8 @@ Public Class FormAdminEjendomme
         Try
             Dim B = Form1.DatafordelerBrugernavn
             Dim p = Form1.DatafordelerPassword
-            xmlJordstykkeString = client.DownloadString("https://services.datafordeler.dk/Matriklen2/Matrikel/2.0.0/REST/SamletFastEjendom?username=" & B & "&password=" & p & "&Matrikelnr=" & matrikelnummer & "&Ejerlavskode=" & ejerlavsnummer & "&format=xml")
-            xmlPolygonString = client.DownloadString("https://services.datafordeler.dk/MATRIKLEN2/MatGaeldendeOgForeloebigWFS/1.0.0/WFS?username=" & B & "&password=" & p & "&service=WFS&request=getfeature&typename=Jordstykke_Gaeldende&Version=1.1.0&Filter=<Filter><And><PropertyIsEqualTo><PropertyName>matrikelnummer</PropertyName><Literal>" & matrikelnummer & "</Literal></PropertyIsEqualTo><PropertyIsEqualTo><PropertyName>ejerlavskode</PropertyName><Literal>" & ejerlavsnummer & "</Literal></PropertyIsEqualTo></And></Filter>")
+            xmlJordstykkeString = client.DownloadString(Form1.DatafordelerAdresse & "/Matriklen2/Matrikel/2.0.0/REST/SamletFastEjendom?username=" & B & "&password=" & p & "&Matrikelnr=" & matrikelnummer & "&Ejerlavskode=" & ejerlavsnummer & "&format=xml")
+            xmlPolygonString = client.DownloadString(Form1.DatafordelerAdresse & "/MATRIKLEN2/MatGaeldendeOgForeloebigWFS/1.0.0/WFS?username=" & B & "&password=" & p & "&service=WFS&request=getfeature&typename=Jordstykke_Gaeldende&Version=1.1.0&Filter=<Filter><And><PropertyIsEqualTo><PropertyName>matrikelnummer</PropertyName><Literal>" & matrikelnummer & "</Literal></PropertyIsEqualTo><PropertyIsEqualTo><PropertyName>ejerlavskode</PropertyName><Literal>" & ejerlavsnummer & "</Literal></PropertyIsEqualTo></And></Filter>")
         Catch ex As System.Exception
             MsgBox("Kunne ikke forbinde til https://services.datafordeler.dk" & vbNewLine & "Er brugernavn og password udfyldt korrekt (tjenestebruger på datafordeler.dk)?")
             fortsaet = False
@@ -355,7 +355,7 @@ Public Class FormAdminEjendomme
                 Try
                     Dim B = Form1.DatafordelerBrugernavn
                     Dim p = Form1.DatafordelerPassword
-                    xmlPolygonString = client.DownloadString("https://services.datafordeler.dk/MATRIKLEN2/MatGaeldendeOgForeloebigWFS/1.0.0/WFS?username=" & B & "&password=" & p & "&service=WFS&request=getfeature&typename=Jordstykke_Gaeldende&Version=1.1.0&Filter=<Filter><PropertyIsEqualTo><PropertyName>samletFastEjendomLokalId</PropertyName><Literal>" & EjendomsNummer & "</Literal></PropertyIsEqualTo></Filter>")
+                    xmlPolygonString = client.DownloadString(Form1.DatafordelerAdresse & "/MATRIKLEN2/MatGaeldendeOgForeloebigWFS/1.0.0/WFS?username=" & B & "&password=" & p & "&service=WFS&request=getfeature&typename=Jordstykke_Gaeldende&Version=1.1.0&Filter=<Filter><PropertyIsEqualTo><PropertyName>samletFastEjendomLokalId</PropertyName><Literal>" & EjendomsNummer & "</Literal></PropertyIsEqualTo></Filter>")
                 Catch ex As System.Exception
                     MsgBox("Kunne ikke forbinde til https://services.datafordeler.dk")
                 End Try
@@ -528,7 +528,7 @@ Public Class FormAdminEjendomme
         Try
             Dim B = Form1.DatafordelerBrugernavn
             Dim p = Form1.DatafordelerPassword
-            reply = client.DownloadString("https://services.datafordeler.dk/EBR/Ejendomsbeliggenhed/1/REST/Ejendomsbeliggenhed?username=" & B & "&password=" & p & "&BFEnr=" & bfenr & "&format=xml")
+            reply = client.DownloadString(Form1.DatafordelerAdresse & "/EBR/Ejendomsbeliggenhed/1/REST/Ejendomsbeliggenhed?username=" & B & "&password=" & p & "&BFEnr=" & bfenr & "&format=xml")
         Catch ex As System.Exception
             MsgBox("Kunne ikke forbinde til https://services.datafordeler.dk" & vbNewLine & "Er brugernavn og password udfyldt korrekt (tjenestebruger på datafordeler.dk)?")
             fortsaet = False
@@ -574,7 +574,7 @@ Public Class FormAdminEjendomme
         Try
             Dim B = Form1.DatafordelerBrugernavn
             Dim p = Form1.DatafordelerPassword
-            Respons = client.DownloadString("https://services.datafordeler.dk/MATRIKLEN2/Matrikel/2.0.0/rest/SamletFastEjendom?Ejerlavskode=" & ejerlavsnummer & "&Matrikelnr=" & matrikelnummer & "&username=" & B & "&password=" & p & "&status=G%C3%A6ldende&format=xml")
+            Respons = client.DownloadString(Form1.DatafordelerAdresse & "/MATRIKLEN2/Matrikel/2.0.0/rest/SamletFastEjendom?Ejerlavskode=" & ejerlavsnummer & "&Matrikelnr=" & matrikelnummer & "&username=" & B & "&password=" & p & "&status=G%C3%A6ldende&format=xml")
         Catch ex As System.Exception
             MsgBox("Kunne ikke forbinde til https://services.datafordeler.dk")
             ejendomFundet = False
@@ -626,7 +626,7 @@ Public Class FormAdminEjendomme
         Dim respons As String = ""
 
         Try
-            respons = client.DownloadString("https://dawa.aws.dk/adresser?postnr=" & tbPostnr.Text & "&vejnavn=" & vejnavn & "&husnr=" & husnr)
+            respons = client.DownloadString(Form1.DawaAdresse & "/adresser?postnr=" & tbPostnr.Text & "&vejnavn=" & vejnavn & "&husnr=" & husnr)
             Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of AdresseClass))(respons)
             ' An empty result list makes wr(0) throw, which is caught and turns into Nothing,
             ' shown to the user as "Adresse ikke fundet".
@@ -654,7 +654,7 @@ Public Class FormAdminEjendomme
         Dim reply As String = ""
 
         Try
-            reply = client.DownloadString("https://ejeroplysninger.example/GetEjeroplysninger/" & ejendom.BFEEjendomsnummer.ToString)
+            reply = client.DownloadString(Form1.EjeroplysningerAdresse & "/GetEjeroplysninger/" & ejendom.BFEEjendomsnummer.ToString)
             Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerClass))(reply)
             ejendom.Ejernavn = ""
             ejendom.Ejeradresse = ""
@@ -712,7 +712,7 @@ Public Class FormAdminEjendomme
             DawaAPIclient.Encoding = Encoding.UTF8
             Dim respons As String = ""
             Try
-                respons = DawaAPIclient.DownloadString("https://dawa.aws.dk/vejnavne?postnr=" & tbPostnr.Text & "&q=" & tbVejnavn.Text & "*")
+                respons = DawaAPIclient.DownloadString(Form1.DawaAdresse & "/vejnavne?postnr=" & tbPostnr.Text & "&q=" & tbVejnavn.Text & "*")
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
@@ -749,7 +749,7 @@ Public Class FormAdminEjendomme
             DawaAPIclient.Encoding = Encoding.UTF8
             Dim respons As String = ""
             Try
-                respons = DawaAPIclient.DownloadString("https://api.dataforsyningen.dk/ejerlav/autocomplete?q=" & tbEjerlavsnavn.Text)
+                respons = DawaAPIclient.DownloadString(Form1.DataforsyningenAdresse & "/ejerlav/autocomplete?q=" & tbEjerlavsnavn.Text)
                 Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerlavClass1))(respons)
                 ' Ejerlav is resized to the result count and kept parallel to the list box items.
                 ReDim Ejerlav(wr.Count - 1)
