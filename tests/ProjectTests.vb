@@ -13,8 +13,7 @@ Public Class ProjectTests
     <Fact>
     Public Sub J1_StartReadsTheSettingsEnablesTheButtonsAndRegistersPop()
         Dim f = Form()
-        Assert.Equal({"Versionscheck af NorvoTia lykkedes ikke. JALLANIX-server ikke tilgængelig!"}, StartBoxes.Take(1))
-        Assert.StartsWith("FormIndstillinger", StartBoxes(1))
+        Assert.StartsWith("FormIndstillinger", Assert.Single(StartBoxes))
         Assert.Equal({"Intet baggrundskort", "Ortofoto", "Skaermkort"}, Read(Function() f.cbWMSValg.Items.Cast(Of String).ToArray()))
         Assert.True(Read(Function() f.btnAdminEjendomme.Enabled AndAlso f.btnAabnProjekt.Enabled))
         Assert.Equal("Test Testesen", Form1.Underskriver(0))
@@ -86,9 +85,7 @@ Public Class ProjectTests
             Using p = Process.Start(info)
                 Try
                     Dim started As Date = Now
-                    ' The version check's box comes first; Return answers it.
                     Do Until Shell("xdotool search --onlyvisible --name ""NorvoTia v""", screen).Length > 0 OrElse (Now - started).TotalSeconds > 60
-                        Shell("xdotool key Return", screen)
                         Threading.Thread.Sleep(1000)
                     Loop
                     Threading.Thread.Sleep(3000)

@@ -16,7 +16,17 @@ Public Module Ui
     Public Class Answer
         Public Expected As String
         Public Act As Action(Of Form)
+        ''' <summary>Runs on the test thread while the dialog stays open, and closes it.</summary>
+        Public Within As Action(Of Form)
     End Class
+
+    ''' <summary>Dialogs that a Within answer holds open: not taken for new boxes.</summary>
+    Private ReadOnly busy As New List(Of Form)
+
+    ''' <summary>A dialog of the program, of type T, worked in by act from the test thread; act closes it.</summary>
+    Public Function Within(Of T As Form)(act As Action(Of T)) As Answer
+        Return New Answer With {.Expected = GetType(T).Name, .Within = Sub(d) act(CType(d, T))}
+    End Function
 
     ''' <summary>A message box whose text holds part, closed with result.</summary>
     Public Function Box(part As String, Optional result As DialogResult = DialogResult.OK) As Answer
@@ -47,11 +57,62 @@ Public Module Ui
         Return main
     End Function
 
-    Private Sub Start()
+    ''' <summary>The service stand-in's address and the copy of its data that the tests may change.</summary>
+    Public Stub As String
+    Public ReadOnly StubData As String = Path.Combine(Folder, "tjenester-data")
+
+    ''' <summary>Writes the program's norvotia.ini: every service at the stand-in, the update server at opdatering.</summary>
+    Public Sub WriteIni(opdatering As String)
+        ' Form1_Load leaves its reader of norvotia.ini for the collector to close.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         File.WriteAllText(Path.Combine(Folder, "norvotia.ini"), String.Join(vbLf, {
             "norvotiasti=" & Folder.TrimEnd("/"c), "logobredde=40",
             "kmskortforsyningbrugernavn=kms", "kmskortforsyningpassword=kmspw",
-            "datafordelerbrugernavn=df", "datafordelerpassword=dfpw", "underskriver=Test Testesen"}))
+            "datafordelerbrugernavn=norvotia", "datafordelerpassword=hemmeligt", "underskriver=Test Testesen",
+            "datafordeleradresse=" & Stub, "dawaadresse=" & Stub, "dataforsyningenadresse=" & Stub,
+            "ejeroplysningeradresse=" & Stub, "opdateringadresse=" & opdatering}))
+    End Sub
+
+    Private Sub StartStub()
+        If Directory.Exists(StubData) Then Directory.Delete(StubData, True)
+        Dim source = Path.Combine(Folder, "data")
+        For Each f In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
+            Dim target = Path.Combine(StubData, f.Substring(source.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            File.Copy(f, target)
+        Next
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Stub = "http://127.0.0.1:" & port
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "Tjenester.exe") & """ " & port & " """ & StubData & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim stand = Process.Start(info)
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() stand.Kill()
+        stand.BeginOutputReadLine()
+        Dim started As Date = Now
+        Do
+            Try
+                Using client As New Net.WebClient()
+                    client.DownloadString(Stub & "/norvotia/versionscheck.txt")
+                End Using
+                Exit Do
+            Catch ex As Net.WebException When (Now - started).TotalSeconds < 30
+                Thread.Sleep(200)
+            End Try
+        Loop
+    End Sub
+
+    Private Sub Start()
+        ' The version check leaves its responses open, which holds a connection each; the tests
+        ' start Form1 more than once in one process.
+        Net.ServicePointManager.DefaultConnectionLimit = 100
+        StartStub()
+        WriteIni(Stub)
+        ' The background maps of wms.ini, served by the stand-in.
+        Dim wms = Path.Combine(Folder, "wms.ini")
+        File.WriteAllText(wms, Text.RegularExpressions.Regex.Replace(File.ReadAllText(wms), "url=https?://[^/?]+", "url=" & Stub))
         ' No logo chosen yet, so the start opens the settings dialog by itself.
         Microsoft.Win32.Registry.SetValue(RegistryKey, "AktuelLogo", "")
         Dim ui As New Thread(Sub() Global.Oversigtskort.My.MyProject.Application.Run(New String() {}))
@@ -67,7 +128,7 @@ Public Module Ui
                 WaitClosed(d)
             End If
             main = Application.OpenForms.OfType(Of Form1).FirstOrDefault(Function(f) f.Visible)
-            If main IsNot Nothing AndAlso StartBoxes.Count >= 2 Then Exit Do
+            If main IsNot Nothing AndAlso StartBoxes.Count >= 1 Then Exit Do
             If (Now - started).TotalSeconds > 30 Then Throw New TimeoutException("The program did not start: " & String.Join(" | ", StartBoxes))
             Thread.Sleep(100)
         Loop
@@ -98,7 +159,16 @@ Public Module Ui
                 d.Invoke(Sub() d.DialogResult = DialogResult.Cancel)
                 Throw New Exception("Expected a box with «" & a.Expected & "», got «" & text & "»")
             End If
-            d.BeginInvoke(CType(Sub() a.Act(d), MethodInvoker))
+            If a.Within IsNot Nothing Then
+                busy.Add(d)
+                Try
+                    a.Within(d)
+                Finally
+                    busy.Remove(d)
+                End Try
+            Else
+                d.BeginInvoke(CType(Sub() a.Act(d), MethodInvoker))
+            End If
             WaitClosed(d)
         Next
         Dim extra = WaitDialog(done)
@@ -133,7 +203,7 @@ Public Module Ui
 
     Private Function OpenDialog() As Form
         Try
-            Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso TypeOf x IsNot Form1)
+            Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso TypeOf x IsNot Form1 AndAlso Not busy.Contains(x))
         Catch ex As InvalidOperationException
             Return Nothing ' the list changed while it was read
         End Try
