@@ -511,9 +511,11 @@ Partial Public Class Form1
                         fritekst(fritekst.Length - 1).Punkt = fritekstPunkt
                         Try
                             ' The entry is already added here, so a font size that fails to
-                            ' convert leaves it with text and position but without that size.
+                            ' convert leaves it with text and position and the dialog's starting
+                            ' size 16, since a size of 0 can't be drawn.
                             fritekst(fritekst.Length - 1).FontStr = FormFritekst.cbFontStr.Text
                         Catch ex As Exception
+                            fritekst(fritekst.Length - 1).FontStr = 16
                             MsgBox("Fontstørrelse skal være et heltal!")
                         End Try
                     End If

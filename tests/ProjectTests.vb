@@ -78,7 +78,7 @@ Public Class ProjectTests
         Microsoft.Win32.Registry.SetValue(RegistryKey, "AktuelLogo", "logo.bmp")
         ' A screen of its own, so that only this program's windows are on it.
         Dim screen = ":" & (50 + Process.GetCurrentProcess().Id Mod 1000).ToString()
-        Using x = Process.Start("Xvfb", screen & " -screen 0 1280x1024x24")
+        Using x = Process.Start(New ProcessStartInfo("Xvfb", screen & " -screen 0 1280x1024x24") With {.UseShellExecute = False})
             Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "norvotia.exe") & """ """ & Pop & """") With {.UseShellExecute = False}
             info.EnvironmentVariables("DISPLAY") = screen
             Threading.Thread.Sleep(1000)
