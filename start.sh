@@ -5,6 +5,7 @@
 set -eu
 cd "$(dirname "$0")"
 bash .ci/install
+bash .ci/printer
 PORT=${PORT:-8765}
 dotnet build src -c Release -o out/app -v q -nologo
 dotnet build stubs/Tjenester -c Release -o out/tjenester -v q -nologo

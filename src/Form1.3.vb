@@ -354,7 +354,7 @@ Partial Public Class Form1
             ' A missing or unreadable nordpil.bmp makes the Bitmap constructor throw. The empty
             ' Catch lets the page print without the north arrow.
             Try
-                Dim bmpPil As New Bitmap(Application.StartupPath & "\nordpil.bmp")
+                Dim bmpPil As New Bitmap(Path.Combine(Application.StartupPath, "nordpil.bmp"))
                 If bmpPil Is Nothing = False Then
                     Dim gPil As Graphics
                     gPil = gPil.FromImage(bmpPil)
@@ -525,7 +525,7 @@ Partial Public Class Form1
             If Logofil.Length > 0 Then
                 If System.IO.File.Exists(NorvoTiasti & "\" & Logofil) = True Then
                     Dim img As Image
-                    img = Image.FromFile(NorvoTiasti & "\" & Logofil)
+                    img = Image.FromFile(Path.Combine(NorvoTiasti, Logofil))
                     ' The height keeps the image's aspect ratio: a 400 x 200 pixel logo drawn 40
                     ' mm wide is 20 mm tall.
                     Dim dstLogo As New Rectangle(MM2PrinterX(stX + 10), MM2PrinterY(stY), Logobredde * unitsPerMM, ((Logobredde * img.Height) / img.Width) * unitsPerMM)

@@ -110,7 +110,7 @@ Partial Public Class Form1
             ' Both the press point and the current point must exist.
             Dim r As New Rectangle(Min(punkterXY(0).X, punkterXY(1).X), Min(punkterXY(0).Y, punkterXY(1).Y), Abs(punkterXY(1).X - punkterXY(0).X), Abs(punkterXY(1).Y - punkterXY(0).Y))
             e.Graphics.DrawRectangle(Pens.Black, r)
-        ElseIf ordre = "print" Then
+        ElseIf ordre = "print" AndAlso punkterXY IsNot Nothing Then
             e.Graphics.DrawImage(panelTegningImage, 0, 0)
             ' Paper millimetres times the scale denominator, divided by 1000, give metres on the
             ' ground, and dividing by metres per pixel gives screen pixels. For example, 297 mm at

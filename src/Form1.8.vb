@@ -97,7 +97,7 @@ Partial Public Class Form1
         ' 10, no logo, no building, 2 properties: 297 - 10 - 31 - 2 - 20 - 6 - 8 - 3 = 217.
         Dim Y As Integer = FormPrint.papirHoejde - PrintBundMargin
         If Logofil.Length > 0 AndAlso File.Exists(NorvoTiasti & "\" & Logofil) Then
-            Dim img As Image = Image.FromFile(NorvoTiasti & "\" & Logofil)
+            Dim img As Image = Image.FromFile(Path.Combine(NorvoTiasti, Logofil))
             ' The logo height follows its aspect ratio at width Logobredde, with a minimum of 25.
             ' Example: Logobredde 40 and a 400×100 image give 10, so 25 is used.
             Y -= Math.Max(Logobredde * img.Height / img.Width, 25)

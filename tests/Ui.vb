@@ -203,7 +203,7 @@ Public Module Ui
 
     Private Function OpenDialog() As Form
         Try
-            Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso TypeOf x IsNot Form1 AndAlso Not busy.Contains(x))
+            Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.IsHandleCreated AndAlso TypeOf x IsNot Form1 AndAlso Not busy.Contains(x))
         Catch ex As InvalidOperationException
             Return Nothing ' the list changed while it was read
         End Try
