@@ -40,7 +40,7 @@ Public Class PrintTests
         Assert.Equal("logo.bmp", Form1.Logofil)
         Assert.Equal(12, Form1.PrintBundMargin)
         ' The map is drawn again at half transparency.
-        Dim p = Read(Function() CType(CallPrivate("BeregnXYfraNE", 550250.0, 6200100.0), Point))
+        Dim p = XY(550250, 6200100)
         Assert.InRange(Read(Function() CType(Field(Of Image)("panelTegningImage"), Bitmap).GetPixel(p.X, p.Y).A), 120, 135)
         ' Fortryd keeps what was stored.
         Run(Sub() f.btnIndstillinger.PerformClick(), Dialog(Of FormIndstillinger)(Sub(d)
@@ -97,9 +97,9 @@ Public Class PrintTests
                                      d.btnOK.PerformClick()
                                  End Sub))
         Assert.Equal("print", Field(Of String)("ordre"))
-        Dim centre = Read(Function() CType(CallPrivate("BeregnXYfraNE", 550250.0, 6200100.0), Point))
-        Run(Sub() GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.panelTegning, {New MouseEventArgs(MouseButtons.None, 0, centre.X, centre.Y, 0)}))
-        Run(Sub() GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.panelTegning, {New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0)}), printed)
+        Dim centre = XY(550250, 6200100)
+        Mouse(f.panelTegning, "Move", New MouseEventArgs(MouseButtons.None, 0, centre.X, centre.Y, 0))
+        Mouse(f.panelTegning, "Down", New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0), printed)
         Dim result = NextPdf(before)
         Assert.Contains("Print", printer)
         Assert.True(Count(result.Page, Function(c) c.R > 200 AndAlso c.G < 140 AndAlso c.B < 140) > 200, "red parcels")

@@ -11,15 +11,10 @@ Public Class ToolTests
         Run(Sub() CallPrivate("AabnProjekt", Path.Combine(Folder, "to-ejendomme.pop")))
     End Sub
 
-    ''' <summary>The panel point of a map coordinate.</summary>
-    Private Function XY(e As Double, n As Double) As Point
-        Return Read(Function() CType(CallPrivate("BeregnXYfraNE", e, n), Point))
-    End Function
-
     ''' <summary>Raises a mouse event of panelTegning (Down, Up, Move, DoubleClick) at the map coordinate.</summary>
     Private Sub Mouse(kind As String, e As Double, n As Double, button As MouseButtons, ParamArray boxes() As Answer)
         Dim p = XY(e, n)
-        Run(Sub() GetType(Control).GetMethod("OnMouse" & kind, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.panelTegning, {New MouseEventArgs(button, If(kind = "DoubleClick", 2, 1), p.X, p.Y, 0)}), boxes)
+        Ui.Mouse(f.panelTegning, kind, New MouseEventArgs(button, If(kind = "DoubleClick", 2, 1), p.X, p.Y, 0), boxes)
     End Sub
 
     Private Sub Click(e As Double, n As Double, ParamArray boxes() As Answer)
@@ -61,7 +56,7 @@ Public Class ToolTests
         Assert.Equal(550250.0, Field(Of Punkt)("panelcenterNE").E)
         Assert.Equal(s0, Scale(), 9)
         Dim p = XY(550100, 6200100)
-        Run(Sub() GetType(Control).GetMethod("OnMouseWheel", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New MouseEventArgs(MouseButtons.None, 0, p.X, p.Y, 120)}))
+        Ui.Mouse(f, "Wheel", New MouseEventArgs(MouseButtons.None, 0, p.X, p.Y, 120))
         Assert.Equal(s0 * 0.76, Scale(), 9)
         Dim under = Read(Function() CType(CallPrivate("BeregnNEfraXY", p.X, p.Y), Punkt))
         Assert.Equal(550100.0, under.E, 0) ' the point under the cursor stays there
@@ -72,7 +67,7 @@ Public Class ToolTests
         Run(Sub() f.btnZoomWindow.PerformClick())
         Dim a = XY(550000, 6200200)
         Mouse("Down", 550000, 6200200, MouseButtons.Left)
-        Run(Sub() GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.panelTegning, {New MouseEventArgs(MouseButtons.Left, 1, a.X + 4, a.Y + 4, 0)}))
+        Ui.Mouse(f.panelTegning, "Up", New MouseEventArgs(MouseButtons.Left, 1, a.X + 4, a.Y + 4, 0))
         Assert.Equal("zoomwindow2", Field(Of String)("ordre"))
         Mouse("Move", 550100, 6200100, MouseButtons.Left)
         Mouse("Up", 550100, 6200100, MouseButtons.Left)
@@ -204,7 +199,7 @@ Public Class ToolTests
         Assert.Equal(2, Field(Of Punkt())("bygning").Length)
         Assert.Equal(550050.0, Field(Of Punkt())("bygning")(1).E, 0)
         Dim near = XY(550150, 6200150)
-        Run(Sub() GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.panelTegning, {New MouseEventArgs(MouseButtons.Left, 1, near.X + 5, near.Y - 5, 0)}))
+        Ui.Mouse(f.panelTegning, "Down", New MouseEventArgs(MouseButtons.Left, 1, near.X + 5, near.Y - 5, 0))
         Assert.Equal(550050.0, Field(Of Punkt())("bygning").Single().E, 0)
     End Sub
 

@@ -180,6 +180,16 @@ Public Module Ui
         If err IsNot Nothing Then Throw New Exception("The program threw: " & err.Message, err)
     End Sub
 
+    ''' <summary>The panel point of a map coordinate.</summary>
+    Public Function XY(e As Double, n As Double) As Point
+        Return Read(Function() CType(CallPrivate("BeregnXYfraNE", e, n), Point))
+    End Function
+
+    ''' <summary>Raises a mouse event of control (OnMouseDown, Up, Move, DoubleClick, Wheel) on the UI thread, as the mouse does.</summary>
+    Public Sub Mouse(control As Control, kind As String, args As MouseEventArgs, ParamArray answers() As Answer)
+        Run(Sub() GetType(Control).GetMethod("OnMouse" & kind, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {args}), answers)
+    End Sub
+
     ''' <summary>Runs fn on the UI thread and returns its value; no box may open.</summary>
     Public Function Read(Of T)(fn As Func(Of T)) As T
         Dim result As T
