@@ -193,7 +193,7 @@ Public Class ServiceTests
                 End Sub, boxes)
         Finally
             If again IsNot Nothing Then Run(Sub() again.Close())
-            WriteIni(Stub)
+            WriteIni(Opdatering)
             Microsoft.Win32.Registry.SetValue(RegistryKey, "AktuelLogo", "")
         End Try
     End Sub
@@ -202,19 +202,22 @@ Public Class ServiceTests
     Public Sub J2_NewerVersionOffersTheNews()
         Form()
         Dim news As String = Nothing
-        StartAgain("20991231", Stub, Box("Der er ny version af NorvoTia", DialogResult.Yes), Dialog(Of FormVisNyheder)(Sub(v)
+        StartAgain("20991231", Opdatering, Box("Der er ny version af NorvoTia", DialogResult.Yes), Dialog(Of FormVisNyheder)(Sub(v)
                                                                                                                         news = v.tbNyheder.Text
                                                                                                                         v.Close()
                                                                                                                     End Sub))
         Assert.StartsWith("NorvoTia 20241210", news)
-        StartAgain("20991231", Stub, Box("Der er ny version af NorvoTia", DialogResult.No))
+        ' The responses that the check leaves open hold the update server's connections, not the services'.
+        Admin(Sub(d) AddByAddress(d, "12"))
+        Assert.Single(Form1.Ejendom)
+        StartAgain("20991231", Opdatering, Box("Der er ny version af NorvoTia", DialogResult.No))
     End Sub
 
     <Fact>
     Public Sub J2_SameVersionShowsNothingAndNoServerSaysSo()
         Form()
-        StartAgain("20241210", Stub)
-        StartAgain("20241209", Stub)
+        StartAgain("20241210", Opdatering)
+        StartAgain("20241209", Opdatering)
         StartAgain("20991231", "http://127.0.0.1:9", Box("Versionscheck af NorvoTia lykkedes ikke. JALLANIX-server ikke tilgængelig!"))
     End Sub
 End Class

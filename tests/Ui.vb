@@ -59,6 +59,8 @@ Public Module Ui
 
     ''' <summary>The service stand-in's address and the copy of its data that the tests may change.</summary>
     Public Stub As String
+    ''' <summary>The update server: a stand-in of its own on the same data, as the real one is a host of its own.</summary>
+    Public Opdatering As String
     Public ReadOnly StubData As String = Path.Combine(Folder, "tjenester-data")
 
     ''' <summary>Writes the program's norvotia.ini: every service at the stand-in, the update server at opdatering.</summary>
@@ -74,7 +76,7 @@ Public Module Ui
             "ejeroplysningeradresse=" & Stub, "opdateringadresse=" & opdatering}))
     End Sub
 
-    Private Sub StartStub()
+    Private Sub CopyStubData()
         If Directory.Exists(StubData) Then Directory.Delete(StubData, True)
         Dim source = Path.Combine(Folder, "data")
         For Each f In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
@@ -82,11 +84,15 @@ Public Module Ui
             Directory.CreateDirectory(Path.GetDirectoryName(target))
             File.Copy(f, target)
         Next
+    End Sub
+
+    ''' <summary>Starts a stand-in on a free port of 127.0.0.1, serving StubData, and returns its address once it answers.</summary>
+    Private Function StartStub() As String
         Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         free.Start()
         Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
         free.Stop()
-        Stub = "http://127.0.0.1:" & port
+        Dim address = "http://127.0.0.1:" & port
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "Tjenester.exe") & """ " & port & " """ & StubData & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Dim stand = Process.Start(info)
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() stand.Kill()
@@ -95,21 +101,23 @@ Public Module Ui
         Do
             Try
                 Using client As New Net.WebClient()
-                    client.DownloadString(Stub & "/norvotia/versionscheck.txt")
+                    client.DownloadString(address & "/norvotia/versionscheck.txt")
                 End Using
-                Exit Do
+                Return address
             Catch ex As Net.WebException When (Now - started).TotalSeconds < 30
                 Thread.Sleep(200)
             End Try
         Loop
-    End Sub
+    End Function
 
     Private Sub Start()
-        ' The version check leaves its responses open, which holds a connection each; the tests
-        ' start Form1 more than once in one process.
-        Net.ServicePointManager.DefaultConnectionLimit = 100
-        StartStub()
-        WriteIni(Stub)
+        CopyStubData()
+        Stub = StartStub()
+        Opdatering = StartStub()
+        ' The version check leaves its responses open, which holds a connection each of the update
+        ' server's; the tests start Form1 more than once in one process.
+        Net.ServicePointManager.FindServicePoint(New Uri(Opdatering)).ConnectionLimit = 100
+        WriteIni(Opdatering)
         ' The background maps of wms.ini, served by the stand-in.
         Dim wms = Path.Combine(Folder, "wms.ini")
         File.WriteAllText(wms, Text.RegularExpressions.Regex.Replace(File.ReadAllText(wms), "url=https?://[^/?]+", "url=" & Stub))
