@@ -27,9 +27,9 @@ Partial Public Class Form1
             ' 500000 gives 0.9996, and E = 700000 gives about 1.00009.
             OSfactor = 0.9996 / Math.Cos((BeregnNEfraXY(e.X, e.Y).E - 500000) / 6378137)
 
-            ' Pixel length times metres per pixel times the factor. For example, 100 px at 0.5
-            ' m/px with factor 0.9996 gives 49.98 m.
-            afstand = (Math.Sqrt(((e.X - punkterXY(0).X) ^ 2) + ((e.Y - punkterXY(0).Y) ^ 2))) * SkalaMPerUnit * OSfactor
+            ' Pixel length times metres per pixel, divided by the factor. For example, 100 px at
+            ' 0.5 m/px with factor 0.9996 gives 50.02 m.
+            afstand = (Math.Sqrt(((e.X - punkterXY(0).X) ^ 2) + ((e.Y - punkterXY(0).Y) ^ 2))) * SkalaMPerUnit / OSfactor
 
             ' With "#.00", a distance below 1 m shows without a leading zero, e.g. ".50m".
             MsgBox("Afstand: " & afstand.ToString("#.00") & "m")

@@ -515,7 +515,7 @@ Partial Public Class Form1
             r1 = (linie1Punkt2.N - linie1Punkt1.N) / (linie1Punkt2.E - linie1Punkt1.E)
         Else
             ' A vertical segment gets a very large slope in place of a division by zero. Its E is
-            ' then replaced by the exact value below.
+            ' then replaced by the exact value below, and N is taken from the other segment.
             r1 = 1.0E+18
         End If
         Dim r2 As Double
@@ -531,6 +531,7 @@ Partial Public Class Form1
             Dim n As Double = y1 + r1 * e
             If (linie1Punkt1.E - linie1Punkt2.E = 0) Then
                 e = linie1Punkt1.E
+                n = y2 + r2 * e
             End If
             If (linie2Punkt1.E - linie2Punkt2.E = 0) Then
                 e = linie2Punkt1.E

@@ -68,7 +68,7 @@ Partial Public Class Form1
         Next
         'Arealet er beregnet i et plant koordinatsystem. Det skal nu korrigeres til kuglen:
         Dim ArealKorrektion As Double = 0.9996 / Math.Cos((jordstykke.Polygon(0).Punkter(0).E - 500000) / 6378137)
-        jAreal = jAreal * ArealKorrektion * ArealKorrektion
+        jAreal = jAreal / (ArealKorrektion * ArealKorrektion)
         ' CInt rounds to a whole square metre, so the returned Double never has decimals.
         Return CInt(jAreal)
     End Function

@@ -174,9 +174,17 @@ Public Class ToolTests
         SplitLine({{550240, 6200250}, {550240, 6199950}}, Box("Ønsker du at foretage den digitaliserede opdeling af matr.nr. 2?", DialogResult.Yes))
         Dim parts = Form1.Ejendom(0).Jordstykke.Where(Function(j) j.Matrikelnr = "2").ToArray()
         Assert.Equal(2, parts.Length)
-        Assert.InRange(parts.Sum(Function(j) j.Areal), 19980, 20000)
+        ' 20000 m² in the projection is 20015 m² on the ground, as the scale factor there is 0.99963.
+        Assert.InRange(parts.Sum(Function(j) j.Areal), 20010, 20020)
         Assert.InRange(parts.Min(Function(j) j.Areal), 7800, 8200) ' the line lies on whole pixels
         Assert.Equal(37500 + parts.Sum(Function(j) j.Areal), Form1.Ejendom(0).ArealEfter)
+        ' The east part split along a line that crosses its vertical edges.
+        Run(Sub() f.btnDelFlade.PerformClick())
+        Click(550270, 6200100)
+        SplitLine({{550230, 6200120}, {550310, 6200120}}, Box("Ønsker du at foretage den digitaliserede opdeling af matr.nr. 2?", DialogResult.Yes))
+        parts = Form1.Ejendom(0).Jordstykke.Where(Function(j) j.Matrikelnr = "2").ToArray()
+        Assert.Equal(3, parts.Length)
+        Assert.InRange(parts.Sum(Function(j) j.Areal), 20010, 20020)
     End Sub
 
     <Fact>
@@ -267,7 +275,7 @@ Public Class ToolTests
                                                                                     d.DialogResult = DialogResult.OK
                                                                                 End Sub})
         Dim metres = Double.Parse(shown.Substring(9).TrimEnd("m"c).Replace(",", "."), Globalization.CultureInfo.InvariantCulture)
-        Assert.InRange(metres, 299.0 * 0.9996, 301.0 * 0.9997)
+        Assert.InRange(metres, 299.0 / 0.9997, 301.0 / 0.9996)
     End Sub
 
     <Fact>
