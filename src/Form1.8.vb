@@ -36,9 +36,9 @@ Partial Public Class Form1
                     PrintDocument1.DefaultPageSettings.PaperSize = A1
             End Select
             If arrPapirStr(1) = "liggende" Then
-                PrintDocument1.PrinterSettings.DefaultPageSettings.Landscape = True
+                PrintDocument1.DefaultPageSettings.Landscape = True
             Else
-                PrintDocument1.PrinterSettings.DefaultPageSettings.Landscape = False
+                PrintDocument1.DefaultPageSettings.Landscape = False
             End If
         End If
         ' The dialog starts from the document's settings and its result is copied back, so the

@@ -108,6 +108,18 @@ Public Class PrintTests
         before = Directory.GetFiles(pdfFolder)
         Run(Sub() f.btnPrint.PerformClick(), Box("Vil du udskrive direkte med tidligere valg?", DialogResult.Yes), printed)
         NextPdf(before)
+        ' A landscape layout prints a page wider than high.
+        before = Directory.GetFiles(pdfFolder)
+        Run(Sub() f.btnPrint.PerformClick(), Box("Vil du udskrive direkte med tidligere valg?", DialogResult.No),
+            Dialog(Of FormPrint)(Sub(d)
+                                     d.cbPapirlayout.Text = "A3 liggende"
+                                     d.btnOK.PerformClick()
+                                 End Sub))
+        Mouse(f.panelTegning, "Move", New MouseEventArgs(MouseButtons.None, 0, centre.X, centre.Y, 0))
+        Mouse(f.panelTegning, "Down", New MouseEventArgs(MouseButtons.Left, 1, centre.X, centre.Y, 0), printed)
+        Dim wide = NextPdf(before).Page
+        Run(Sub() Global.Oversigtskort.My.MyProject.Forms.FormPrint.cbPapirlayout.Text = "A4 stående")
+        Assert.True(wide.Width > wide.Height, "landscape")
         Settings("", 20, "9")
     End Sub
 
