@@ -166,6 +166,8 @@ Public Class FormAdminEjendomme
         ' A root node's Index equals the property's position in Form1.Ejendom, because udfyldTabel
         ' adds one root node per property in array order.
         If tvEjendomme.SelectedNode IsNot Nothing AndAlso tvEjendomme.SelectedNode.Index > -1 Then
+            ' A selected parcel node stands for its property.
+            If tvEjendomme.SelectedNode.Parent IsNot Nothing Then tvEjendomme.SelectedNode = tvEjendomme.SelectedNode.Parent
             Dim ikkeFlyttet As Boolean
             Dim jj As Integer
             Dim kk As Integer
@@ -358,6 +360,8 @@ Public Class FormAdminEjendomme
                     xmlPolygonString = client.DownloadString(Form1.DatafordelerAdresse & "/MATRIKLEN2/MatGaeldendeOgForeloebigWFS/1.0.0/WFS?username=" & B & "&password=" & p & "&service=WFS&request=getfeature&typename=Jordstykke_Gaeldende&Version=1.1.0&Filter=<Filter><PropertyIsEqualTo><PropertyName>samletFastEjendomLokalId</PropertyName><Literal>" & EjendomsNummer & "</Literal></PropertyIsEqualTo></Filter>")
                 Catch ex As System.Exception
                     MsgBox("Kunne ikke forbinde til https://services.datafordeler.dk")
+                    Me.Cursor = Cursors.Default
+                    Return Nothing
                 End Try
                 PolygonXmlDoc.LoadXml(xmlPolygonString)
             End If
@@ -470,27 +474,30 @@ Public Class FormAdminEjendomme
                             End If
                         Next
 
-                        'Laver betegnelse
-                        Dim mtknr As String = EjendomReturn.Jordstykke(0).Matrikelnr
-                        Dim ejerlavsNavn As String = EjendomReturn.Jordstykke(0).Ejerlavsnavn
-                        ' The label uses the first parcel that is not a common lot. If every
-                        ' parcel is one, it keeps the first parcel's number and district.
-                        j = -1
-                        Do
-                            j += 1
-                            If EjendomReturn.Jordstykke(j).Faelleslod = False Then
-                                mtknr = EjendomReturn.Jordstykke(j).Matrikelnr
-                                ejerlavsNavn = EjendomReturn.Jordstykke(j).Ejerlavsnavn
-                            End If
-                        Loop Until EjendomReturn.Jordstykke(j).Faelleslod = False Or j = EjendomReturn.Jordstykke.Length - 1
+                        ' Every parcel declined, or none found: no label, and the caller finds no parcels.
+                        If EjendomReturn.Jordstykke IsNot Nothing Then
+                            'Laver betegnelse
+                            Dim mtknr As String = EjendomReturn.Jordstykke(0).Matrikelnr
+                            Dim ejerlavsNavn As String = EjendomReturn.Jordstykke(0).Ejerlavsnavn
+                            ' The label uses the first parcel that is not a common lot. If every
+                            ' parcel is one, it keeps the first parcel's number and district.
+                            j = -1
+                            Do
+                                j += 1
+                                If EjendomReturn.Jordstykke(j).Faelleslod = False Then
+                                    mtknr = EjendomReturn.Jordstykke(j).Matrikelnr
+                                    ejerlavsNavn = EjendomReturn.Jordstykke(j).Ejerlavsnavn
+                                End If
+                            Loop Until EjendomReturn.Jordstykke(j).Faelleslod = False Or j = EjendomReturn.Jordstykke.Length - 1
 
-                        ' Example: "Matr.nr. 12a m.fl. " when the property has more than one kept
-                        ' parcel.
-                        EjendomReturn.Betegnelse = "Matr.nr. " & mtknr & " "
-                        If EjendomReturn.Jordstykke.Length > 1 Then
-                            EjendomReturn.Betegnelse &= "m.fl. "
+                            ' Example: "Matr.nr. 12a m.fl. " when the property has more than one kept
+                            ' parcel.
+                            EjendomReturn.Betegnelse = "Matr.nr. " & mtknr & " "
+                            If EjendomReturn.Jordstykke.Length > 1 Then
+                                EjendomReturn.Betegnelse &= "m.fl. "
+                            End If
+                            EjendomReturn.Betegnelse2 = ejerlavsNavn
                         End If
-                        EjendomReturn.Betegnelse2 = ejerlavsNavn
                     End If
                     EjendomReturn.Adgangsadresse = HentAdgangsadresseFraREST(EjendomReturn.BFEEjendomsnummer)
                 End If
