@@ -40,7 +40,7 @@ Partial Public Class Form1
                 myWebRequest = CType(Net.WebRequest.Create(url2), Net.HttpWebRequest)
                 myWebRequest.Proxy = Nothing
                 Try
-                    myWebResponse = CType(myWebRequest.GetResponse(), Net.HttpWebResponse)
+                    If OK Then myWebResponse = CType(myWebRequest.GetResponse(), Net.HttpWebResponse)
                 Catch ex As Exception
                     ' Once a request fails, OK stays False, later tiles are skipped and one
                     ' message is shown at the end.
@@ -56,6 +56,8 @@ Partial Public Class Form1
                     Catch ex As Exception
                         MsgBox("Kunne ikke hente WMS-billedet!")
                         res = Nothing
+                        ' No later tile is fetched, as the set would have a hole.
+                        restwidth = 0 : restheight = 0
                     End Try
                     myWebResponse.Close()
                 End If
