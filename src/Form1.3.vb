@@ -62,6 +62,9 @@ Partial Public Class Form1
                         Loop Until x >= pointE
                         forskubN += 1200
                     Loop Until forskubN >= pointN
+                    For Each tile As Image In ImgWMS
+                        tile.Dispose()
+                    Next
                 End If
                 ImgWMS = Nothing
             End If
@@ -81,6 +84,9 @@ Partial Public Class Form1
                     Loop Until x >= pointE
                     forskubN += 1200
                 Loop Until forskubN >= pointN
+                For Each tile As Image In ImgWMS
+                    tile.Dispose()
+                Next
             End If
             ImgWMS = Nothing
         End If
@@ -171,6 +177,7 @@ Partial Public Class Form1
                                                 b2 += 6
                                             Next
                                         Next
+                                        bPrikFarve.Dispose()
                                     End If
 
                                     ' A parcel that has changed hands keeps its original owner's
@@ -183,12 +190,14 @@ Partial Public Class Form1
                                         For b As Integer = 0 To bmpTriangel.Height + bmpTriangel.Width Step 20
                                             gTriangel.DrawLine(pEjerlavFarve, 0, b, bmpTriangel.Width, b - bmpTriangel.Width)
                                         Next
+                                        pEjerlavFarve.Dispose()
                                     End If
 
 
                                     Dim TriangelBrush As New TextureBrush(bmpTriangel)
                                     gTriangel.Dispose()
                                     bmpTriangel.Dispose()
+                                    bEjendomFarve.Dispose()
                                     gJordstykke.FillPolygon(TriangelBrush, polygonPoints)
                                     TriangelBrush.Dispose()
                                 Else
@@ -290,6 +299,7 @@ Partial Public Class Form1
                     ' reads upward.
                     gEjer.RotateTransform(360 - (180 * vejnavn(v).Retning / Math.PI))
                     gEjer.DrawString(vejnavn(v).Navn, vejnavnfont, Brushes.Black, 0, 0, vejStro)
+                    vejnavnfont.Dispose()
                     ' The transform is reset after each label so the next translate and rotate do
                     ' not add to this one.
                     gEjer.ResetTransform()
@@ -312,6 +322,7 @@ Partial Public Class Form1
                     vejStro.LineAlignment = StringAlignment.Far
                     gEjer.TranslateTransform(cp.X, cp.Y)
                     gEjer.DrawString(fritekst(v).Tekst, fritekstfont, Brushes.Black, 0, 0, vejStro)
+                    fritekstfont.Dispose()
                     gEjer.ResetTransform()
                     vejStro.Dispose()
                 Next
@@ -369,6 +380,7 @@ Partial Public Class Form1
                     e.Graphics.DrawImage(bmpPil, dstPil, 0, 0, bmpPil.Width, bmpPil.Height, GraphicsUnit.Pixel)
 
                     gPil.Dispose()
+                    bmpPil.Dispose()
                 End If
                 bmpPil = Nothing
             Catch ex As Exception
@@ -490,6 +502,7 @@ Partial Public Class Form1
                 End If
 
                 e.Graphics.FillRectangle(enhedsBrush, MM2PrinterX(stX + 12), MM2PrinterY(stY + (i * liste_hoejde) + 2), 24, 24)
+                enhedsBrush.Dispose()
                 e.Graphics.DrawRectangle(Pens.Black, MM2PrinterX(stX + 12), MM2PrinterY(stY + (i * liste_hoejde) + 2), 24, 24)
                 e.Graphics.DrawString(Ejendom(i).Betegnelse, New Font("Arial", 8, FontStyle.Regular), Brushes.Black, MM2PrinterX(stX + 22), MM2PrinterY(stY + (i * liste_hoejde) + 0.5))
                 e.Graphics.DrawString(Ejendom(i).Betegnelse2, New Font("Arial", 8, FontStyle.Regular), Brushes.Black, MM2PrinterX(stX + 22), MM2PrinterY(stY + (i * liste_hoejde) + 3.5))
@@ -530,6 +543,7 @@ Partial Public Class Form1
                     ' mm wide is 20 mm tall.
                     Dim dstLogo As New Rectangle(MM2PrinterX(stX + 10), MM2PrinterY(stY), Logobredde * unitsPerMM, ((Logobredde * img.Height) / img.Width) * unitsPerMM)
                     e.Graphics.DrawImage(img, dstLogo, 0, 0, img.Width, img.Height, GraphicsUnit.Pixel)
+                    img.Dispose()
                     img = Nothing
                 End If
             End If
@@ -566,6 +580,8 @@ Partial Public Class Form1
             gEjer.Dispose()
             bmpEjer.Dispose()
         End If
+        g.Dispose()
+        bmpWMS.Dispose()
 
         ToolStripStatusLabel1.Text = oldstatustext
     End Sub

@@ -159,6 +159,7 @@ Partial Public Class Form1
                                                 yy += 6
                                             Next
                                         Next
+                                        flademønsterPrik.Dispose()
                                     End If
                                     'diagonalstreg markerer at ejendommen er gået tabt
                                     If Not e = Ejendom(e).Jordstykke(j).OprindeligEjendomID Then
@@ -169,11 +170,13 @@ Partial Public Class Form1
                                         For xy As Integer = 0 To flademønstertBmp.Height + flademønstertBmp.Width Step 15
                                             flademønstertgraphics.DrawLine(stregfarve, 0, xy, flademønstertBmp.Width, xy - flademønstertBmp.Width)
                                         Next
+                                        stregfarve.Dispose()
                                     End If
                                     Dim flademønster = New TextureBrush(flademønstertBmp)
 
                                     flademønstertgraphics.Dispose()
                                     flademønstertBmp.Dispose()
+                                    flademønsterFarve.Dispose()
 
                                     'udfyldning af polygon fladefarve
 
@@ -195,6 +198,7 @@ Partial Public Class Form1
 
                                 jdkBitmapGraphics.DrawPolygon(flglPen, punkter)
                             End If
+                            hexValue.Dispose()
                         Next
                         'each jordstykke need to be drawn individually, otherwise some elements won't show if FillPolygon is drawn individually
                         ImageBaggrund.SetColorKey(Color.White, Color.White)
@@ -254,6 +258,7 @@ Partial Public Class Form1
             jdkBitmapClonegraphics.Dispose()
             jdkBitmapClone.Dispose()
             whiteBrush.Dispose()
+            flglPen.Dispose()
 
             If Not bygning Is Nothing Then
                 Dim bgpen As New Pen(Color.Black, 2)
@@ -262,6 +267,7 @@ Partial Public Class Form1
                     Dim r As New Rectangle(p.X - 8, p.Y - 8, 16, 16)
                     jdksgraphics.DrawEllipse(bgpen, r)
                 Next
+                bgpen.Dispose()
             End If
 
             'tegning af vejnavn
@@ -281,6 +287,7 @@ Partial Public Class Form1
                     ' The reset is needed so the next label's translate does not add to this one.
                     jdksgraphics.ResetTransform()
                     vejnavnStringFormat.Dispose()
+                    vejnavnFont.Dispose()
                 Next
             End If
 
@@ -299,6 +306,7 @@ Partial Public Class Form1
                     ' In fritekst1 mode every anchor is ringed in red so it can be picked.
                     If ordre = "fritekst1" Then jdksgraphics.DrawEllipse(Pens.Red, p.X - 5, p.Y - 5, 10, 10)
                     fritekstStringFormat.Dispose()
+                    fritekstFont.Dispose()
                 Next
             End If
             ' The colour matrix is added only after the parcel loop. Per-parcel composites use
@@ -340,6 +348,7 @@ Partial Public Class Form1
             End If
         End If
         baggrundGraphics.Dispose()
+        ImageBaggrund.Dispose()
     End Sub
     Public Sub zoomExtents()
 

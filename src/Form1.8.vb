@@ -101,6 +101,7 @@ Partial Public Class Form1
             ' The logo height follows its aspect ratio at width Logobredde, with a minimum of 25.
             ' Example: Logobredde 40 and a 400×100 image give 10, so 25 is used.
             Y -= Math.Max(Logobredde * img.Height / img.Width, 25)
+            img.Dispose()
             img = Nothing
         Else
             Y -= 31
