@@ -164,18 +164,21 @@ Partial Public Class Form1
                     End If
                 End If
             Loop While srLine IsNot Nothing
+            oFile.Close()
             If DatafordelerBrugernavn = "" Or DatafordelerPassword = "" Then
                 MsgBox("For at kunne tilføje nye ejendeomme til NorvoTia, skal DatafordelerBrugernavn og DatafordelerPassword sættes i norvotia.ini" & vbNewLine & "Se mere på datafordeler.dk om oprettelse af tjenestebruger.")
             End If
         Else
             MsgBox("NorvoTia.ini ikke fundet", MsgBoxStyle.Critical)
             Me.Close()
+            Exit Sub
         End If
         ' The folder is required because the file association below builds the icon and command
         ' paths from it.
         If NorvoTiasti.Length = 0 Then
             MsgBox("NorvoTiasti ikke angivet i NorvoTia.ini!", MsgBoxStyle.Critical)
             Me.Close()
+            Exit Sub
         End If
 
         'Gennemtjek versionsnummer mod jallanix-server. Versionsnummeret er de sidste cifre i formens titel

@@ -65,9 +65,6 @@ Public Module Ui
 
     ''' <summary>Writes the program's norvotia.ini: every service at the stand-in, the update server at opdatering.</summary>
     Public Sub WriteIni(opdatering As String)
-        ' Form1_Load leaves its reader of norvotia.ini for the collector to close.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
         File.WriteAllText(Path.Combine(Folder, "norvotia.ini"), String.Join(vbLf, {
             "norvotiasti=" & Folder.TrimEnd("/"c), "logobredde=40",
             "kmskortforsyningbrugernavn=kms", "kmskortforsyningpassword=kmspw",
