@@ -10,10 +10,11 @@ Partial Public Class Form1
     Private Sub panelTegning_MouseMove(sender As Object, e As MouseEventArgs) Handles panelTegning.MouseMove
         If ordre = "delflade3" Then 'Digitaliser delflader
             ' The repaint area is built from the previous tracking point before it moves, so the
-            ' old rubber-band line is erased along with the new one.
+            ' old rubber-band line is erased, and then from the new one, so the new line is drawn.
             Dim r As New Rectangle(Min(punkterXY(punkterXY.Length - 1).X, punktXYTracking.X - 10), Min(punkterXY(punkterXY.Length - 1).Y, punktXYTracking.Y - 10), Abs(punktXYTracking.X - punkterXY(punkterXY.Length - 1).X) + 20, Abs(punktXYTracking.Y - punkterXY(punkterXY.Length - 1).Y) + 20)
             punktXYTracking = New Point(e.X, e.Y)
             panelTegning.Invalidate(r)
+            panelTegning.Invalidate(New Rectangle(Min(punkterXY(punkterXY.Length - 1).X, punktXYTracking.X - 10), Min(punkterXY(punkterXY.Length - 1).Y, punktXYTracking.Y - 10), Abs(punktXYTracking.X - punkterXY(punkterXY.Length - 1).X) + 20, Abs(punktXYTracking.Y - punkterXY(punkterXY.Length - 1).Y) + 20))
         End If
 
         If ordre = "pan" And e.Button = Windows.Forms.MouseButtons.Left Then 'Pan af kortudsnit

@@ -347,7 +347,10 @@ search:
                         iSoeg += 1
                         ' Grows the polygon by one point before it is filled.
                         ReDim Preserve Polygon(iLinjeSoeg).Punkter(iSoeg)
-                        If bestFlade = 0 Then MsgBox("Ups")
+                        If bestFlade = 0 Then
+                            MsgBox("Ups")
+                            Exit Sub
+                        End If
                         If bestFlade = 2 Then
                             Polygon(iLinjeSoeg).Punkter(iSoeg) = linjer(bestlinje).Punkt2
                             linjer(bestlinje).FladeTilVenstre = 2

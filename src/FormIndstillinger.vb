@@ -99,7 +99,7 @@ Public Class FormIndstillinger
         ' Åbn dialog til valg af logo-fil
         Dim OpenFileDialog1 As OpenFileDialog = New OpenFileDialog()
         OpenFileDialog1.Title = "Vælg logo-fil"
-        OpenFileDialog1.Filter = "Grafik-filer|*.jpg;*.bmp;*.giv"
+        OpenFileDialog1.Filter = "Grafik-filer|*.jpg;*.bmp;*.gif"
 
         Select Case OpenFileDialog1.ShowDialog()
             Case Windows.Forms.DialogResult.OK

@@ -55,9 +55,9 @@ Public Class FormPrint
         If cbPapirlayout.Text.IndexOf("A2") > -1 Then MsgBox("Ved udskrift i A2 kan det være nødvendigt at nedsætte udskriftkvaliteten for ikke at overbelaste systemet")
         If cbPapirlayout.Text.IndexOf("A1") > -1 Then
             MsgBox("Ved udskrift i A1 er det være nødvendigt at nedsætte udskriftkvaliteten for ikke at overbelaste systemet")
-            ' Sets 75 even if the user chose less, so 50 becomes 75; only then is the maximum
+            ' A quality above 75 is lowered to 75, a lower one is kept; only then is the maximum
             ' lowered to match.
-            nupUdskriftskvalitet.Value = 75
+            nupUdskriftskvalitet.Value = Math.Min(nupUdskriftskvalitet.Value, 75)
             nupUdskriftskvalitet.Maximum = 75
         Else
             ' Leaving A1 raises the limit again but keeps the value at 75.
