@@ -74,7 +74,7 @@ Partial Public Class Form1
         ' Buildings, road names, free text and the mode overlays are all inside this block, so
         ' none of them are drawn while Ejendom is Nothing.
         If Not Ejendom Is Nothing Then
-            Dim flglPen As New Pen(Color.Black, 1)
+            Dim omridsPen As New Pen(Color.Black, 1)
             Dim jdks As New Bitmap(panelTegning.Width, panelTegning.Height)
             Dim jdksgraphics As Graphics = Graphics.FromImage(jdks)
 
@@ -111,7 +111,7 @@ Partial Public Class Form1
                             ' index, with red always 0 so it can never be the white background. An
                             ' index of 256 or more wraps and shares a colour with a lower index,
                             ' e.g. property 257 reads back as 1.
-                            Dim hexValue As New SolidBrush(Color.FromArgb(0, e Mod 256, j Mod 256))
+                            Dim individuelFarve As New SolidBrush(Color.FromArgb(0, e Mod 256, j Mod 256))
 
                             Dim punkter(Ejendom(e).Jordstykke(j).Polygon(f).Punkter.Length - 1) As Point
                             For i As Integer = 0 To Ejendom(e).Jordstykke(j).Polygon(f).Punkter.Length - 1
@@ -184,7 +184,7 @@ Partial Public Class Form1
                                     ' The clone gets the flat hit-test colour instead of the
                                     ' pattern, so bmpJordstykkerIndividuelleFarver ends up with
                                     ' one exact colour per parcel.
-                                    jdkBitmapClonegraphics.FillPolygon(hexValue, punkter)
+                                    jdkBitmapClonegraphics.FillPolygon(individuelFarve, punkter)
 
                                     flademønster.Dispose()
                                 Else
@@ -196,9 +196,9 @@ Partial Public Class Form1
                                 End If
                                 'udfyldning af polygon stregfarve
 
-                                jdkBitmapGraphics.DrawPolygon(flglPen, punkter)
+                                jdkBitmapGraphics.DrawPolygon(omridsPen, punkter)
                             End If
-                            hexValue.Dispose()
+                            individuelFarve.Dispose()
                         Next
                         'each jordstykke need to be drawn individually, otherwise some elements won't show if FillPolygon is drawn individually
                         ImageBaggrund.SetColorKey(Color.White, Color.White)
@@ -258,7 +258,7 @@ Partial Public Class Form1
             jdkBitmapClonegraphics.Dispose()
             jdkBitmapClone.Dispose()
             whiteBrush.Dispose()
-            flglPen.Dispose()
+            omridsPen.Dispose()
 
             If Not bygning Is Nothing Then
                 Dim bgpen As New Pen(Color.Black, 2)

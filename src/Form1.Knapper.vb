@@ -220,7 +220,7 @@ Partial Public Class Form1
     SkiftOrdre("vejnavn")
   End Sub
 
-#Region "RBG"
+#Region "RGB"
 
   ''' <summary>
   ''' Expects R, G and B from 0 to 1, because L is compared with 0.5 and S uses 2 - max - min. H

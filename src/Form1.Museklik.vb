@@ -413,15 +413,15 @@ Partial Public Class Form1
                     If Not vejnavneliste Is Nothing Then
                         For i = 0 To vejnavneliste.Length - 1
                             For ii = 0 To vejnavneliste(i).Punkter.Length - 2
-                                Dim DALOL As New DALDOL
-                                DALOL.Beregn(pktVejudpeg.N, pktVejudpeg.E, vejnavneliste(i).Punkter(ii).N, vejnavneliste(i).Punkter(ii).E, vejnavneliste(i).Punkter(ii + 1).N, vejnavneliste(i).Punkter(ii + 1).E)
+                                Dim vejAfstand As New DALDOL
+                                vejAfstand.Beregn(pktVejudpeg.N, pktVejudpeg.E, vejnavneliste(i).Punkter(ii).N, vejnavneliste(i).Punkter(ii).E, vejnavneliste(i).Punkter(ii + 1).N, vejnavneliste(i).Punkter(ii + 1).E)
                                 'hvis DAL er større end 0 OG mindre en ellepsoide-distancen
-                                If DALOL.DAL > 0 And DALOL.DAL < DALOL.Linjedist Then
-                                    If Math.Abs(DALOL.DOL) / SkalaMPerUnit < maxafstand Then
+                                If vejAfstand.DAL > 0 And vejAfstand.DAL < vejAfstand.Linjedist Then
+                                    If Math.Abs(vejAfstand.DOL) / SkalaMPerUnit < maxafstand Then
                                         'gem informationer
-                                        maxafstand = Math.Abs(DALOL.DOL) / SkalaMPerUnit
+                                        maxafstand = Math.Abs(vejAfstand.DOL) / SkalaMPerUnit
                                         vejnavnVej = vejnavneliste(i).Vejnavn
-                                        vejnavnretning = DALOL.Linjeretning
+                                        vejnavnretning = vejAfstand.Linjeretning
                                         ' Directions strictly between π/2 and 3π/2 are turned half
                                         ' a circle, e.g. 2.5 becomes about −0.64, so the name is
                                         ' not drawn upside down.

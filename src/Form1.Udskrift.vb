@@ -142,14 +142,14 @@ Partial Public Class Form1
                                     ' The pattern bitmap is the size of the whole page, so the
                                     ' TextureBrush never repeats, and stripes and dots stay
                                     ' aligned with the page across neighbouring parcels.
-                                    Dim bmpTriangel As New Bitmap(Kvalitetsfaktor * FormPrint.papirBredde, Kvalitetsfaktor * FormPrint.papirHoejde)
-                                    Dim gTriangel As Graphics
-                                    gTriangel = gTriangel.FromImage(bmpTriangel)
+                                    Dim bmpFlademoenster As New Bitmap(Kvalitetsfaktor * FormPrint.papirBredde, Kvalitetsfaktor * FormPrint.papirHoejde)
+                                    Dim gFlademoenster As Graphics
+                                    gFlademoenster = gFlademoenster.FromImage(bmpFlademoenster)
                                     ' OprindeligEjendomID is an index into Ejendom. The fill uses
                                     ' the colour of the property the parcel came from, not the
                                     ' current owner's.
                                     Dim bEjendomFarve As New SolidBrush(Ejendom(Ejendom(i).Jordstykke(j).OprindeligEjendomID).FladeFarve)
-                                    gTriangel.FillRectangle(bEjendomFarve, 0, 0, bmpTriangel.Width, bmpTriangel.Height)
+                                    gFlademoenster.FillRectangle(bEjendomFarve, 0, 0, bmpFlademoenster.Width, bmpFlademoenster.Height)
                                     If Ejendom(Ejendom(i).Jordstykke(j).OprindeligEjendomID).PrikMoenster = True Then
                                         Dim H, L, S As Double
                                         RgbToHls(bEjendomFarve.Color.R, bEjendomFarve.Color.G, bEjendomFarve.Color.B, H, L, S)
@@ -170,10 +170,10 @@ Partial Public Class Form1
                                         ' Each row of dots is shifted 6 pixels right of the row
                                         ' above, which gives slanted rows. Starting at minus the
                                         ' width keeps the left edge covered after the shift.
-                                        For w As Integer = -bmpTriangel.Width To bmpTriangel.Width Step 20
+                                        For w As Integer = -bmpFlademoenster.Width To bmpFlademoenster.Width Step 20
                                             Dim b2 As Integer = 0
-                                            For py As Integer = 0 To bmpTriangel.Height Step 20
-                                                gTriangel.FillEllipse(bPrikFarve, w + b2, py, 6, 6)
+                                            For py As Integer = 0 To bmpFlademoenster.Height Step 20
+                                                gFlademoenster.FillEllipse(bPrikFarve, w + b2, py, 6, 6)
                                                 b2 += 6
                                             Next
                                         Next
@@ -187,19 +187,19 @@ Partial Public Class Form1
                                     ' corner.
                                     If i <> Ejendom(i).Jordstykke(j).OprindeligEjendomID Then
                                         Dim pEjerlavFarve As New Pen(Ejendom(i).FladeFarve, 5)
-                                        For b As Integer = 0 To bmpTriangel.Height + bmpTriangel.Width Step 20
-                                            gTriangel.DrawLine(pEjerlavFarve, 0, b, bmpTriangel.Width, b - bmpTriangel.Width)
+                                        For b As Integer = 0 To bmpFlademoenster.Height + bmpFlademoenster.Width Step 20
+                                            gFlademoenster.DrawLine(pEjerlavFarve, 0, b, bmpFlademoenster.Width, b - bmpFlademoenster.Width)
                                         Next
                                         pEjerlavFarve.Dispose()
                                     End If
 
 
-                                    Dim TriangelBrush As New TextureBrush(bmpTriangel)
-                                    gTriangel.Dispose()
-                                    bmpTriangel.Dispose()
+                                    Dim flademoensterBrush As New TextureBrush(bmpFlademoenster)
+                                    gFlademoenster.Dispose()
+                                    bmpFlademoenster.Dispose()
                                     bEjendomFarve.Dispose()
-                                    gJordstykke.FillPolygon(TriangelBrush, polygonPoints)
-                                    TriangelBrush.Dispose()
+                                    gJordstykke.FillPolygon(flademoensterBrush, polygonPoints)
+                                    flademoensterBrush.Dispose()
                                 Else
                                     ' Inner rings are filled white so the colour key later turns
                                     ' them into holes. This works only if the outer ring comes
@@ -451,30 +451,30 @@ Partial Public Class Form1
                     'Kun originalt ejerlav
                     Dim FrontColorSub As Color = Color.FromArgb(((255 - (Ejendom(Ejendom(i).Jordstykke(0).OprindeligEjendomID).FladeFarve.R)) * (transparency) / 100) + Ejendom(Ejendom(i).Jordstykke(0).OprindeligEjendomID).FladeFarve.R, ((255 - (Ejendom(Ejendom(i).Jordstykke(0).OprindeligEjendomID).FladeFarve.G)) * (transparency) / 100) + Ejendom(Ejendom(i).Jordstykke(0).OprindeligEjendomID).FladeFarve.G, ((255 - (Ejendom(Ejendom(i).Jordstykke(0).OprindeligEjendomID).FladeFarve.B)) * (transparency) / 100) + Ejendom(Ejendom(i).Jordstykke(0).OprindeligEjendomID).FladeFarve.B)
 
-                    Dim b7 As New Bitmap(Kvalitetsfaktor * FormPrint.papirBredde, Kvalitetsfaktor * FormPrint.papirHoejde)
-                    Dim vfm7 As Graphics
-                    vfm7 = vfm7.FromImage(b7)
-                    Dim fillb7 As New SolidBrush(FrontColorSub)
-                    vfm7.FillRectangle(fillb7, 0, 0, b7.Width, b7.Height)
-                    Dim p As New Pen(FrontColor, 2)
-                    For b As Integer = 0 To b7.Height + b7.Width Step 8
-                        vfm7.DrawLine(p, 0, b, b7.Width, b - b7.Width)
-                    Next
-                    enhedsBrush = New TextureBrush(b7)
-                    vfm7.Dispose()
-                    b7.Dispose()
-
-                Else
-
                     Dim bmpStribe As New Bitmap(Kvalitetsfaktor * FormPrint.papirBredde, Kvalitetsfaktor * FormPrint.papirHoejde)
                     Dim gStribe As Graphics
                     gStribe = gStribe.FromImage(bmpStribe)
-                    Dim stribeBrush As New SolidBrush(FrontColor)
-                    gStribe.FillRectangle(stribeBrush, 0, 0, bmpStribe.Width, bmpStribe.Height)
+                    Dim stribeBaggrund As New SolidBrush(FrontColorSub)
+                    gStribe.FillRectangle(stribeBaggrund, 0, 0, bmpStribe.Width, bmpStribe.Height)
+                    Dim p As New Pen(FrontColor, 2)
+                    For b As Integer = 0 To bmpStribe.Height + bmpStribe.Width Step 8
+                        gStribe.DrawLine(p, 0, b, bmpStribe.Width, b - bmpStribe.Width)
+                    Next
+                    enhedsBrush = New TextureBrush(bmpStribe)
+                    gStribe.Dispose()
+                    bmpStribe.Dispose()
+
+                Else
+
+                    Dim bmpFlade As New Bitmap(Kvalitetsfaktor * FormPrint.papirBredde, Kvalitetsfaktor * FormPrint.papirHoejde)
+                    Dim gFlade As Graphics
+                    gFlade = gFlade.FromImage(bmpFlade)
+                    Dim fladeBrush As New SolidBrush(FrontColor)
+                    gFlade.FillRectangle(fladeBrush, 0, 0, bmpFlade.Width, bmpFlade.Height)
 
                     If Ejendom(i).PrikMoenster = True Then
                         Dim H, L, S As Double
-                        RgbToHls(stribeBrush.Color.R, stribeBrush.Color.G, stribeBrush.Color.B, H, L, S)
+                        RgbToHls(fladeBrush.Color.R, fladeBrush.Color.G, fladeBrush.Color.B, H, L, S)
                         H += 180
                         If H > 360 Then H -= 360
 
@@ -486,18 +486,18 @@ Partial Public Class Form1
 
                         ' The dots are smaller and denser than on the map so the pattern still
                         ' shows in the small swatch.
-                        For w As Integer = -bmpStribe.Width To bmpStribe.Width Step 7
+                        For w As Integer = -bmpFlade.Width To bmpFlade.Width Step 7
                             Dim b2 As Integer = 0
-                            For py As Integer = 0 To bmpStribe.Height Step 7
-                                gStribe.FillEllipse(bPrikFarve, w + b2, py, 3, 3)
+                            For py As Integer = 0 To bmpFlade.Height Step 7
+                                gFlade.FillEllipse(bPrikFarve, w + b2, py, 3, 3)
                                 b2 += 6
                             Next
                         Next
                     End If
 
-                    enhedsBrush = New TextureBrush(bmpStribe)
-                    gStribe.Dispose()
-                    bmpStribe.Dispose()
+                    enhedsBrush = New TextureBrush(bmpFlade)
+                    gFlade.Dispose()
+                    bmpFlade.Dispose()
 
                 End If
 

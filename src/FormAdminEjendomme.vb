@@ -757,14 +757,14 @@ Public Class FormAdminEjendomme
             Dim respons As String = ""
             Try
                 respons = DawaAPIclient.DownloadString(Form1.DataforsyningenAdresse & "/ejerlav/autocomplete?q=" & tbEjerlavsnavn.Text)
-                Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerlavClass1))(respons)
+                Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerlavForslagClass))(respons)
                 ' Ejerlav is resized to the result count and kept parallel to the list box items.
                 ReDim Ejerlav(wr.Count - 1)
                 Dim j As Integer = -1
-                For Each ejerlavClass As EjerlavClass1 In wr
+                For Each forslag As EjerlavForslagClass In wr
                     j += 1
-                    Ejerlav(j).Ejerlavsnavn = ejerlavClass.ejerlav.navn
-                    Ejerlav(j).Ejerlavsnr = ejerlavClass.ejerlav.kode
+                    Ejerlav(j).Ejerlavsnavn = forslag.ejerlav.navn
+                    Ejerlav(j).Ejerlavsnr = forslag.ejerlav.kode
                     lbEjerlavsnavn.Items.Add(Ejerlav(j).Ejerlavsnavn & " - " & Ejerlav(j).Ejerlavsnr)
                 Next
                 If lbEjerlavsnavn.Items.Count > 0 Then

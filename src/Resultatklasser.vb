@@ -14,15 +14,15 @@ Public Class AdresseClass
 End Class
 Public Class AdgangsadresseClass
     Public matrikelnr As String
-    Public ejerlav As EjerlavClass2
+    Public ejerlav As EjerlavClass
 End Class
 ''' <summary>
 ''' Mirrors replies that nest the district under an ejerlav key.
 ''' </summary>
-Public Class EjerlavClass1
-    Public ejerlav As EjerlavClass2
+Public Class EjerlavForslagClass
+    Public ejerlav As EjerlavClass
 End Class
-Public Class EjerlavClass2
+Public Class EjerlavClass
     Public kode As String
     Public navn As String
 End Class
