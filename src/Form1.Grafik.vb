@@ -422,15 +422,11 @@ Partial Public Class Form1
 
     Private Sub btnIndstillinger_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnIndstillinger.Click
         SkiftOrdre("")
-        Dim AktuelLogo As String
-        Dim transparens As Integer
         If FormIndstillinger.ShowDialog() = DialogResult.OK Then
-            AktuelLogo = My.Computer.Registry.GetValue(registryKey, "AktuelLogo", "")
-            Logofil = AktuelLogo
+            Logofil = My.Computer.Registry.GetValue(registryKey, "AktuelLogo", "")
             ' The registry returns strings, which are converted implicitly. Transparency is a
             ' percentage where 0 is opaque and 100 hides the overlay.
-            transparens = My.Computer.Registry.GetValue(registryKey, "Transparens", "20")
-            transparency = transparens
+            transparency = My.Computer.Registry.GetValue(registryKey, "Transparens", "20")
             PrintBundMargin = My.Computer.Registry.GetValue(registryKey, "PrintBundMargin", "9")
             If Not Underskriver Is Nothing Then
                 For u As Integer = 0 To Underskriver.Length - 1

@@ -13,25 +13,23 @@ Partial Public Class Form1
         ' words, and an unknown size leaves the paper size unchanged.
         arrPapirStr = FormPrint.cbPapirlayout.Text.Split(" ")
         If arrPapirStr.Length() = 2 Then
-            Dim strPapirstr As String
-            strPapirstr = arrPapirStr(0)
-            Select Case strPapirstr
+            Select Case arrPapirStr(0)
                 Case "A4"
                     ' PaperSize is given in hundredths of an inch: 210 mm gives Ceiling(826.8) =
                     ' 827, and 297 mm gives 1170.
-                    Dim A4 As PaperSize = New Printing.PaperSize("PaperA4", CInt(Math.Ceiling(210 / 25.4 * 100)), CInt(Math.Ceiling(297 / 25.4 * 100)))
+                    Dim A4 As PaperSize = New Printing.PaperSize("PaperA4", CInt(Math.Ceiling(210 * unitsPerMM)), CInt(Math.Ceiling(297 * unitsPerMM)))
                     PrintDocument1.PrinterSettings.DefaultPageSettings.PaperSize = A4
                     PrintDocument1.DefaultPageSettings.PaperSize = A4
                 Case "A3"
-                    Dim A3 As PaperSize = New Printing.PaperSize("PaperA3", CInt(Math.Ceiling(297 / 25.4 * 100)), CInt(Math.Ceiling(420 / 25.4 * 100)))
+                    Dim A3 As PaperSize = New Printing.PaperSize("PaperA3", CInt(Math.Ceiling(297 * unitsPerMM)), CInt(Math.Ceiling(420 * unitsPerMM)))
                     PrintDocument1.PrinterSettings.DefaultPageSettings.PaperSize = A3
                     PrintDocument1.DefaultPageSettings.PaperSize = A3
                 Case "A2"
-                    Dim A2 As PaperSize = New Printing.PaperSize("PaperA2", CInt(Math.Ceiling(420 / 25.4 * 100)), CInt(Math.Ceiling(594 / 25.4 * 100)))
+                    Dim A2 As PaperSize = New Printing.PaperSize("PaperA2", CInt(Math.Ceiling(420 * unitsPerMM)), CInt(Math.Ceiling(594 * unitsPerMM)))
                     PrintDocument1.PrinterSettings.DefaultPageSettings.PaperSize = A2
                     PrintDocument1.DefaultPageSettings.PaperSize = A2
                 Case "A1"
-                    Dim A1 As PaperSize = New Printing.PaperSize("PaperA1", CInt(Math.Ceiling(594 / 25.4 * 100)), CInt(Math.Ceiling(840 / 25.4 * 100)))
+                    Dim A1 As PaperSize = New Printing.PaperSize("PaperA1", CInt(Math.Ceiling(594 * unitsPerMM)), CInt(Math.Ceiling(840 * unitsPerMM)))
                     PrintDocument1.PrinterSettings.DefaultPageSettings.PaperSize = A1
                     PrintDocument1.DefaultPageSettings.PaperSize = A1
             End Select

@@ -367,9 +367,6 @@ Partial Public Class Form1
             Try
                 Dim bmpPil As New Bitmap(Path.Combine(Application.StartupPath, "nordpil.bmp"))
                 If bmpPil Is Nothing = False Then
-                    Dim gPil As Graphics
-                    gPil = gPil.FromImage(bmpPil)
-
                     Dim dstPil As Rectangle
 
                     If FormPrint.cbKorthovedHoejreSide.Checked = True Then
@@ -379,7 +376,6 @@ Partial Public Class Form1
                     End If
                     e.Graphics.DrawImage(bmpPil, dstPil, 0, 0, bmpPil.Width, bmpPil.Height, GraphicsUnit.Pixel)
 
-                    gPil.Dispose()
                     bmpPil.Dispose()
                 End If
                 bmpPil = Nothing

@@ -34,9 +34,9 @@ Partial Public Class Form1
                 url2 = url2.Replace("%HEIGHT%", height.ToString())
                 ' Decimal commas from the current culture become points; the box is
                 ' minX,minY,maxX,maxY in map units.
-                Dim bbox As Object = minX.ToString().Replace(",", ".") & "," & (maxY - scaleMPerUnit * height).ToString().Replace(",", ".") & ","
+                Dim bbox As String = minX.ToString().Replace(",", ".") & "," & (maxY - scaleMPerUnit * height).ToString().Replace(",", ".") & ","
                 bbox &= (minX + scaleMPerUnit * width).ToString().Replace(",", ".") & "," & maxY.ToString().Replace(",", ".")
-                url2 = url2.Replace("%BBOX%", CStr(bbox))
+                url2 = url2.Replace("%BBOX%", bbox)
                 myWebRequest = CType(Net.WebRequest.Create(url2), Net.HttpWebRequest)
                 myWebRequest.Proxy = Nothing
                 Try

@@ -634,7 +634,7 @@ Public Class FormAdminEjendomme
 
         Try
             respons = client.DownloadString(Form1.DawaAdresse & "/adresser?postnr=" & tbPostnr.Text & "&vejnavn=" & vejnavn & "&husnr=" & husnr)
-            Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of AdresseClass))(respons)
+            Dim wr As List(Of AdresseClass) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of AdresseClass))(respons)
             ' An empty result list makes wr(0) throw, which is caught and turns into Nothing,
             ' shown to the user as "Adresse ikke fundet".
             ReturnerMatrFraAdresse = wr(0)
@@ -662,7 +662,7 @@ Public Class FormAdminEjendomme
 
         Try
             reply = client.DownloadString(Form1.EjeroplysningerAdresse & "/GetEjeroplysninger/" & ejendom.BFEEjendomsnummer.ToString)
-            Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerClass))(reply)
+            Dim wr As List(Of EjerClass) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerClass))(reply)
             ejendom.Ejernavn = ""
             ejendom.Ejeradresse = ""
             If wr IsNot Nothing Then
@@ -725,7 +725,7 @@ Public Class FormAdminEjendomme
             End Try
 
             Try
-                Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of VejnavnClass))(respons)
+                Dim wr As List(Of VejnavnClass) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of VejnavnClass))(respons)
                 For Each vej As VejnavnClass In wr
                     lbVejnavn.Items.Add(vej.navn)
                 Next
@@ -757,7 +757,7 @@ Public Class FormAdminEjendomme
             Dim respons As String = ""
             Try
                 respons = DawaAPIclient.DownloadString(Form1.DataforsyningenAdresse & "/ejerlav/autocomplete?q=" & tbEjerlavsnavn.Text)
-                Dim wr As Object = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerlavForslagClass))(respons)
+                Dim wr As List(Of EjerlavForslagClass) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of EjerlavForslagClass))(respons)
                 ' Ejerlav is resized to the result count and kept parallel to the list box items.
                 ReDim Ejerlav(wr.Count - 1)
                 Dim j As Integer = -1
