@@ -37,10 +37,10 @@ Public Module ExtensionMethods
         For i = 0 To pktLst.Count - 1
             Dim element As Punkt = pktLst(i)
             element.R = Math.Sqrt((element.X - XMid) ^ 2 + (element.Y - YMid) ^ 2)
-            Dim Height As Double = element.X - XMid
-            Dim Bredde As Double = element.Y - YMid
-            ' A Bredde of zero makes the division infinite or NaN rather than raising an error.
-            element.V = -1 * Math.Atan(Height / Bredde)
+            Dim Bredde As Double = element.X - XMid
+            Dim Hoejde As Double = element.Y - YMid
+            ' A Hoejde of zero makes the division infinite or NaN rather than raising an error.
+            element.V = -1 * Math.Atan(Bredde / Hoejde)
             If ondsretning Then
                 If element.V < 0 Then 'I 4. kvadrant
                     element.V += 2 * Math.PI
